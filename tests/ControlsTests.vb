@@ -1,0 +1,90 @@
+Imports Selrino.Builder.Controls
+
+' The dialogs share one message loop under Mono, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class ControlsTests
+
+    Private Shared Function ToHsv(ByVal R As Integer, ByVal G As Integer, ByVal B As Integer) As Integer()
+        Dim hsv As ColorConverter.HSV = ColorConverter.RGBtoHSV(New ColorConverter.RGB(R, G, B))
+        Return New Integer() {hsv.Hue, hsv.Saturation, hsv.Value}
+    End Function
+
+    <Fact>
+    Public Sub ColorConverter_ConvertsOnTheByteScale()
+        Assert.Equal(New Integer() {0, 255, 255}, ToHsv(255, 0, 0))
+        Assert.Equal(New Integer() {170, 255, 128}, ToHsv(0, 0, 128))
+        Assert.Equal(New Integer() {0, 0, 128}, ToHsv(128, 128, 128))
+
+        Dim hsv As New ColorConverter.HSV
+        hsv.Hue = 85 : hsv.Saturation = 255 : hsv.Value = 255
+        Assert.Equal(Color.FromArgb(0, 255, 0).ToArgb(), ColorConverter.HSVtoColor(hsv).ToArgb())
+
+        Dim Back As Color = ColorConverter.HSVtoColor(ColorConverter.RGBtoHSV(New ColorConverter.RGB(200, 120, 40)))
+        Assert.InRange(Back.R, 198, 202)
+        Assert.InRange(Back.G, 118, 122)
+        Assert.InRange(Back.B, 38, 42)
+    End Sub
+
+    <Fact>
+    Public Sub Slider_ValueRaisesValueChangedButSetValueDoesNot()
+        Dim Slider As New Slider
+        Dim Raised As New List(Of Single)
+        AddHandler Slider.ValueChanged, Sub(Value As Single) Raised.Add(Value)
+
+        Slider.SetValue(0.25F)
+        Slider.Value = 0.5F
+
+        Assert.Equal(New Single() {0.5F}, Raised.ToArray())
+        Assert.Equal(0.5F, Slider.Value)
+    End Sub
+
+    <Fact>
+    Public Sub GradientTrackBar_ResetKeepsStartColor()
+        Dim Track As New GradientTrackBar
+        Track.Reset(Color.Red, Color.Blue)
+        Assert.Equal(Color.Red, Track.StartColor)
+    End Sub
+
+    <Fact>
+    Public Sub FontCommandLink_SelectedFontRaisesFontChanged()
+        Dim Link As New FontCommandLink
+        Dim Raised As Object = Nothing
+        AddHandler Link.FontChanged, Sub(sender As Object) Raised = sender
+
+        Link.SelectedFont = New Font(FontFamily.GenericSansSerif, 12)
+
+        Assert.Same(Link, Raised)
+    End Sub
+
+    <Fact>
+    Public Sub ColorDialog_ShowsTheColorSetBeforeItOpens()
+        Dim Dialog As New ColorDialog
+        Dim Texts As New List(Of String)
+        Dialog.Color = Color.FromArgb(51, 102, 204)
+        AddHandler Dialog.Shown, Sub()
+                                     Texts.AddRange(TextBoxTexts(Dialog))
+                                     Dialog.Close()
+                                 End Sub
+
+        Dialog.ShowDialog()
+
+        Assert.Contains("#3366CC", Texts)
+        Assert.Contains("51", Texts)
+        Assert.Contains("102", Texts)
+        Assert.Contains("204", Texts)
+    End Sub
+
+    ''' <summary>
+    ''' The texts of every TextBox below Parent, found through the public Controls collections.
+    ''' </summary>
+    Friend Shared Function TextBoxTexts(ByVal Parent As Control) As List(Of String)
+        Dim Texts As New List(Of String)
+        For Each Child As Control In Parent.Controls
+            If TypeOf Child Is TextBox Then Texts.Add(Child.Text)
+            Texts.AddRange(TextBoxTexts(Child))
+        Next
+        Return Texts
+    End Function
+
+End Class
