@@ -155,6 +155,11 @@ Public Class OptionDialog
                     Opt.Value = CType(Ctrl.Value, CheckBox).Checked
 
                 Case OptionType.RadioGroup
+                    ' CreateRadioOption checks the button whose Text equals the default, so Text is the
+                    ' value.
+                    For Each rb As Control In Ctrl.Value.Controls
+                        If TypeOf rb Is RadioButton AndAlso CType(rb, RadioButton).Checked Then Opt.Value = rb.Text
+                    Next
 
                 Case OptionType.Slider
                     Opt.Value = CType(Ctrl.Value, TrackBar).Value
@@ -317,10 +322,10 @@ Public Class OptionDialog
     End Sub
 
     Public Function Show() As DialogResult
-        ' Save runs after the form closes, whatever the result. On Cancel, Revert has already run,
-        ' but the controls still hold their edits and Save reads them.
+        ' Save runs only after Ok. On Cancel, Revert has already put every Value back, and the
+        ' controls still hold their edits.
         ShowForm()
-        Save()
+        If _Result = Windows.Forms.DialogResult.OK Then Save()
         Return _Result
     End Function
 
@@ -329,7 +334,7 @@ Public Class OptionDialog
         Dialog.Title = DialogTitle
         Dialog.ShowApply = ApplyButton
         Dialog.ShowForm()
-        Dialog.Save()
+        If _Result = Windows.Forms.DialogResult.OK Then Dialog.Save()
         Return _Result
     End Function
 
@@ -505,6 +510,7 @@ Public Class OptionDialog
         tb.Font = _Font
         tb.Text = Opt.DefaultValue
         tb.Multiline = Opt.MultiLine
+        tb.UseSystemPasswordChar = Opt.Password
         tb.Width = _Form.ClientSize.Width - _ControlRightPadding - _ControlLeftPadding
 
         ' With a length limit the box is only wide enough for that many "W" characters, capped at
