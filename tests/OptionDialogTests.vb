@@ -1,0 +1,115 @@
+Imports Selrino.Builder
+
+Public Class OptionDialogTests
+
+    Private WithEvents _Dialog As OptionDialog
+    Private _Applied As String
+
+    ''' <summary>
+    ''' A text with a tip, a password text, a checkbox, a radio group, a select, a slider and a
+    ''' colour, built as the example builds them.
+    ''' </summary>
+    Public Sub New()
+        _Dialog = New OptionDialog
+        _Dialog.Title = "Test"
+        _Dialog.ShowApply = True
+        Add(New OptionDialog.OptionText, OptionDialog.OptionType.Text, "Name", "Selrino").Tip = "tip"
+        CType(Add(New OptionDialog.OptionText, OptionDialog.OptionType.Text, "Password", "secret"), OptionDialog.OptionText).Password = True
+        Add(New OptionDialog.Option, OptionDialog.OptionType.Checkbox, "Enabled", "True")
+        Dim Size As OptionDialog.OptionRadioGroup = Add(New OptionDialog.OptionRadioGroup, OptionDialog.OptionType.RadioGroup, "Size", "Medium")
+        Size.Options.Add("0", "Small") : Size.Options.Add("1", "Medium") : Size.Options.Add("2", "Large")
+        Dim Theme As OptionDialog.OptionSelect = Add(New OptionDialog.OptionSelect, OptionDialog.OptionType.Select, "Theme", "dark")
+        Theme.Options.Add("Light", "light") : Theme.Options.Add("Dark", "dark")
+        Dim Volume As OptionDialog.OptionSlider = Add(New OptionDialog.OptionSlider, OptionDialog.OptionType.Slider, "Volume", "50")
+        Volume.MaxValue = 100
+        Add(New OptionDialog.Option, OptionDialog.OptionType.Color, "Colour", "Red")
+    End Sub
+
+    Private Function Add(ByVal Opt As OptionDialog.Option, ByVal Type As OptionDialog.OptionType, ByVal Label As String, ByVal DefaultValue As String) As OptionDialog.Option
+        Opt.Type = Type : Opt.Label = Label : Opt.DefaultValue = DefaultValue
+        _Dialog.Options.Add(Opt)
+        Return Opt
+    End Function
+
+    Private Function ValueOf(ByVal Label As String) As String
+        Return _Dialog.Options.Cast(Of OptionDialog.Option)().Single(Function(o) o.Label = Label).Value
+    End Function
+
+    Private Sub Edit(ByVal Form As Form)
+        Find(Of TextBox)(Form, "Name_Text").Text = "Edited"
+        Find(Of CheckBox)(Form, "Enabled_Checkbox").Checked = False
+        Find(Of Panel)(Form, "Size_RadioGroup").Controls.OfType(Of RadioButton)().Single(Function(r) r.Text = "Large").Checked = True
+        Find(Of ComboBox)(Form, "Theme_Select").SelectedIndex = 0
+        Find(Of TrackBar)(Form, "Volume_Slider").Value = 80
+    End Sub
+
+    Private Sub Dialog_ApplyClicked() Handles _Dialog.ApplyClicked
+        _Applied = ValueOf("Name")
+    End Sub
+
+    <Fact>
+    Public Sub Ok_HandsBackWhatWasEdited()
+        Dim Result As DialogResult = ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                                                          Edit(Form)
+                                                                          FindButton(Form, "&Ok").PerformClick()
+                                                                      End Sub)
+
+        Assert.Equal(DialogResult.OK, Result)
+        Assert.Equal({"Edited", "False", "Large", "light", "80"}, {ValueOf("Name"), ValueOf("Enabled"), ValueOf("Size"), ValueOf("Theme"), ValueOf("Volume")})
+    End Sub
+
+    <Fact>
+    Public Sub Cancel_LeavesEveryValueAtItsDefault()
+        Dim Result As DialogResult = ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                                                          Edit(Form)
+                                                                          FindButton(Form, "&Cancel").PerformClick()
+                                                                      End Sub)
+
+        Assert.Equal(DialogResult.Cancel, Result)
+        Assert.Equal({"Selrino", "True", "dark", "50"}, {ValueOf("Name"), ValueOf("Enabled"), ValueOf("Theme"), ValueOf("Volume")})
+    End Sub
+
+    <Fact>
+    Public Sub Apply_RaisesApplyClickedWhileTheValuesHoldTheEdits()
+        ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                             Edit(Form)
+                                             FindButton(Form, "&Apply").PerformClick()
+                                             Assert.False(FindButton(Form, "&Apply").Enabled)
+                                             FindButton(Form, "&Cancel").PerformClick()
+                                         End Sub)
+
+        Assert.Equal("Edited", _Applied)
+    End Sub
+
+    <Fact>
+    Public Sub Reset_PutsTheControlsBackAndEnablesApply()
+        ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                             Edit(Form)
+                                             FindButton(Form, "&Apply").PerformClick()
+                                             _Dialog.Reset()
+                                             Assert.Equal("Selrino", Find(Of TextBox)(Form, "Name_Text").Text)
+                                             Assert.True(Find(Of CheckBox)(Form, "Enabled_Checkbox").Checked)
+                                             Assert.Equal(1, Find(Of ComboBox)(Form, "Theme_Select").SelectedIndex)
+                                             Assert.Equal(50, Find(Of TrackBar)(Form, "Volume_Slider").Value)
+                                             Assert.True(FindButton(Form, "&Apply").Enabled)
+                                             FindButton(Form, "&Cancel").PerformClick()
+                                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PasswordOption_IsMasked()
+        ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                             Assert.True(Find(Of TextBox)(Form, "Password_Text").UseSystemPasswordChar)
+                                             Assert.False(Find(Of TextBox)(Form, "Name_Text").UseSystemPasswordChar)
+                                             FindButton(Form, "&Cancel").PerformClick()
+                                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ColorOption_ValueIsHtml()
+        ShowWith(AddressOf _Dialog.Show, Sub(Form) FindButton(Form, "&Ok").PerformClick())
+
+        Assert.Equal("#FF0000", ValueOf("Colour"))
+    End Sub
+
+End Class
