@@ -463,6 +463,7 @@ Public Class ConfigDialog : Inherits Form
     Page.Page.BackColor = SystemColors.Window
     Page.Page.AutoScroll = False
     _Pages.Add(Page.NavigationLabel, Page)
+    _PagePanel.Controls.Add(Page.Page)
   End Sub
 
   ''' <summary>
@@ -474,6 +475,14 @@ Public Class ConfigDialog : Inherits Form
     TrayLabel.ID = ID
     TrayLabel.Label = Label
     _TrayLabels.Add(TrayLabel)
+  End Sub
+
+  ''' <summary>
+  ''' Lets the caller's page code enable Apply when a setting changes; clicking Apply disables it
+  ''' again.
+  ''' </summary>
+  Public Sub EnableApply()
+    _Apply.Enabled = True
   End Sub
 
   Private Sub ShowPage(ByVal NavigationLabel As String)
@@ -499,6 +508,7 @@ Public Class ConfigDialog : Inherits Form
     End Get
     Set(ByVal value As Boolean)
       _DialogShowApply = value
+      SetButtonPosition()
     End Set
   End Property
 
