@@ -133,6 +133,7 @@ Module Program
         Dim Box As New TextBox
         Box.Location = New Point(12, 40)
         Box.Width = 260
+        AddHandler Box.TextChanged, Sub(sender As Object, e As EventArgs) _Config.EnableApply()
         Page.Controls.Add(Box)
         Return Page
     End Function
