@@ -86,12 +86,11 @@ Public Class ColorDialog
         Me._ToolBarHsvButton.Checked = False
         AddHandler Me._ToolBarHsvButton.Click, AddressOf ToolbarHsvButton_Click
 
-        Dim ToolBarCustomColorsButton As New ToolStripButton
+        Dim ToolBarCustomColorsButton As New ToolStripDropDownButton
         ToolBarCustomColorsButton.Text = " View Custom Colors "
         ToolBarCustomColorsButton.ToolTipText = "View Custom Color List"
         ToolBarCustomColorsButton.DisplayStyle = ToolStripItemDisplayStyle.Text
-        ToolBarCustomColorsButton.Checked = False
-        AddHandler ToolBarCustomColorsButton.Click, AddressOf CustomColorsButton_Click
+        AddHandler ToolBarCustomColorsButton.DropDownOpening, AddressOf CustomColorsButton_Click
 
         Me._ToolBar.Items.Add(Me._ToolBarRgbButton)
         Me._ToolBar.Items.Add(Me._ToolBarHsvButton)
@@ -126,9 +125,9 @@ Public Class ColorDialog
     End Sub
 
     ''' <summary>
-    ''' Routes a color chosen outside the sliders (load, swatch, valid hex) to the visible mode.
-    ''' BaseColor keeps the hue and saturation at full value and becomes the bright end of the L
-    ''' track.
+    ''' Routes a color chosen outside the sliders (load, mode switch, swatch, custom color, valid
+    ''' hex) to the visible mode. BaseColor keeps the hue and saturation at full value and becomes
+    ''' the bright end of the L track.
     ''' </summary>
     Private Sub ChangeColor(ByVal SelectedColor As Color)
         Dim rgb As New ColorConverter.RGB(SelectedColor.R, SelectedColor.G, SelectedColor.B)
@@ -633,8 +632,23 @@ Public Class ColorDialog
         End If
     End Sub
 
+    ''' <summary>
+    ''' Fills the button's drop-down with one swatch per custom color each time it opens. With no
+    ''' custom colors the list is empty and does not open; choosing a swatch selects its color.
+    ''' </summary>
     Private Sub CustomColorsButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim Button As ToolStripDropDownButton = CType(sender, ToolStripDropDownButton)
+        Button.DropDownItems.Clear()
+        If Me._CustomColors Is Nothing Then Exit Sub
 
+        For Each CustomColor As Color In Me._CustomColors
+            Dim Swatch As New Bitmap(16, 16)
+            Using g As Graphics = Graphics.FromImage(Swatch)
+                g.Clear(CustomColor)
+            End Using
+            Dim Item As ToolStripItem = Button.DropDownItems.Add(Me.ColorToHtml(CustomColor), Swatch)
+            AddHandler Item.Click, Sub() Me.ChangeColor(CustomColor)
+        Next
     End Sub
 
     ''' <summary>
@@ -650,6 +664,8 @@ Public Class ColorDialog
         Me._ToolBarHsvButton.Checked = Not (Me._ToolBarRgbButton.Checked)
         Me._PanelRgb.Visible = Me._ToolBarRgbButton.Checked
         Me._PanelHsl.Visible = Me._ToolBarHsvButton.Checked
+        ' Hands the current color to the mode now shown.
+        Me.ChangeColor(Me._SelectedColor)
     End Sub
 
     Private Sub ToolbarRgbButton_Click(ByVal Sender As Object, ByVal e As EventArgs)
@@ -660,6 +676,8 @@ Public Class ColorDialog
         Me._ToolBarHsvButton.Checked = Not (Me._ToolBarRgbButton.Checked)
         Me._PanelRgb.Visible = Me._ToolBarRgbButton.Checked
         Me._PanelHsl.Visible = Me._ToolBarHsvButton.Checked
+        ' Hands the current color to the mode now shown.
+        Me.ChangeColor(Me._SelectedColor)
     End Sub
 
     ''' <summary>
@@ -807,6 +825,18 @@ Public Class ColorDialog
         End Get
         Set(ByVal value As Color)
             Me._SelectedColor = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The colors listed by the View Custom Colors button.
+    ''' </summary>
+    Public Property CustomColors() As Color()
+        Get
+            Return Me._CustomColors
+        End Get
+        Set(ByVal value As Color())
+            Me._CustomColors = value
         End Set
     End Property
 
