@@ -1,5 +1,5 @@
 ''' <summary>
-''' Starts one of the library's dialogs, chosen by the first argument: options or config.
+''' Starts one of the library's dialogs, chosen by the first argument: options, config or color.
 ''' </summary>
 Module Program
 
@@ -11,7 +11,8 @@ Module Program
         Select Case If(Args.Length > 0, Args(0), String.Empty)
             Case "options" : ShowOptions()
             Case "config" : ShowConfig()
-            Case Else : Console.WriteLine("usage: Example.exe options|config")
+            Case "color" : ShowColor()
+            Case Else : Console.WriteLine("usage: Example.exe options|config|color")
         End Select
     End Sub
 
@@ -104,6 +105,15 @@ Module Program
             If TypeOf Opt Is OptionDialog.OptionFont Then Value = CType(Opt, OptionDialog.OptionFont).Value
             Console.WriteLine("  " & Opt.Label & " = " & If(Value Is Nothing, "(nothing)", Value.ToString()))
         Next
+    End Sub
+
+    Private Sub ShowColor()
+        Dim Dialog As New Selrino.Builder.ColorDialog
+        Dialog.Color = Color.FromArgb(200, 100, 50)
+        Dialog.CustomColors = New Color() {Color.FromArgb(0, 128, 128), Color.FromArgb(255, 215, 0)}
+
+        Console.WriteLine("Result: " & Dialog.ShowDialog().ToString())
+        Console.WriteLine("  Color = " & Dialog.Color.ToString())
     End Sub
 
     Private Sub ShowConfig()
