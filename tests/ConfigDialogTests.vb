@@ -32,10 +32,6 @@ Public Class ConfigDialogTests
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Label, {EventArgs.Empty})
     End Sub
 
-    Private Shared Function AllControls(ByVal Parent As Control) As IEnumerable(Of Control)
-        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
-
     <Fact>
     Public Sub NavigationLabel_ShowsItsPage()
         Dim Shown As New List(Of Boolean)

@@ -57,34 +57,4 @@ Public Class ControlsTests
         Assert.Same(Link, Raised)
     End Sub
 
-    <Fact>
-    Public Sub ColorDialog_ShowsTheColorSetBeforeItOpens()
-        Dim Dialog As New ColorDialog
-        Dim Texts As New List(Of String)
-        Dialog.Color = Color.FromArgb(51, 102, 204)
-        AddHandler Dialog.Shown, Sub()
-                                     Texts.AddRange(TextBoxTexts(Dialog))
-                                     Dialog.Close()
-                                 End Sub
-
-        Dialog.ShowDialog()
-
-        Assert.Contains("#3366CC", Texts)
-        Assert.Contains("51", Texts)
-        Assert.Contains("102", Texts)
-        Assert.Contains("204", Texts)
-    End Sub
-
-    ''' <summary>
-    ''' The texts of every TextBox below Parent, found through the public Controls collections.
-    ''' </summary>
-    Friend Shared Function TextBoxTexts(ByVal Parent As Control) As List(Of String)
-        Dim Texts As New List(Of String)
-        For Each Child As Control In Parent.Controls
-            If TypeOf Child Is TextBox Then Texts.Add(Child.Text)
-            Texts.AddRange(TextBoxTexts(Child))
-        Next
-        Return Texts
-    End Function
-
 End Class

@@ -31,6 +31,10 @@ Friend Module DialogHelper
         Return CType(Parent.Controls.Find(Name, True).Single(), T)
     End Function
 
+    Friend Function AllControls(ByVal Parent As Control) As IEnumerable(Of Control)
+        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
     Friend Function FindButton(ByVal Parent As Control, ByVal Text As String) As Button
         Return Parent.Controls.OfType(Of Button)().Single(Function(b) b.Text = Text)
     End Function
