@@ -69,4 +69,30 @@ Public Class ColorDialogTests
         Assert.InRange(hsv.Value, 198, 202)
     End Sub
 
+    <Fact>
+    Public Sub HexBox_PartialEntryKeepsItsTextAndZeroesMissingChannels()
+        ShowWith(AddressOf _Dialog.ShowDialog, Sub(Form)
+                                                   Dim Hex As TextBox = AllControls(Form).OfType(Of TextBox)().Single(Function(t) t.MaxLength = 7)
+                                                   Hex.Text = "1A"
+                                                   Raise(Hex, "OnKeyUp", New KeyEventArgs(Keys.A))
+                                                   Assert.Equal("1A", Hex.Text)
+                                                   FindButton(Form, "&Ok").PerformClick()
+                                               End Sub)
+
+        Assert.Equal(Color.FromArgb(26, 0, 0).ToArgb(), _Dialog.Color.ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub NumberBox_ClampsToItsRange()
+        ShowWith(AddressOf _Dialog.ShowDialog, Sub(Form)
+                                                   Dim Red As TextBox = ModePanel(Form, "R").Controls.OfType(Of TextBox)().First()
+                                                   Red.Text = "300"
+                                                   Raise(Red, "OnKeyUp", New KeyEventArgs(Keys.D0))
+                                                   Assert.Equal("255", Red.Text)
+                                                   FindButton(Form, "&Ok").PerformClick()
+                                               End Sub)
+
+        Assert.Equal(255, _Dialog.Color.R)
+    End Sub
+
 End Class

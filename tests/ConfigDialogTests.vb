@@ -28,8 +28,7 @@ Public Class ConfigDialogTests
     ''' Raises Click on a label of the navigation panel, as a mouse click on it would.
     ''' </summary>
     Private Sub ClickLabel(ByVal Form As Form, ByVal Text As String)
-        Dim Label As Control = AllControls(Form).First(Function(c) TypeOf c Is Label AndAlso c.Text = Text)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Label, {EventArgs.Empty})
+        Raise(AllControls(Form).First(Function(c) TypeOf c Is Label AndAlso c.Text = Text), "OnClick", EventArgs.Empty)
     End Sub
 
     <Fact>
@@ -92,6 +91,17 @@ Public Class ConfigDialogTests
                                                    Dim Panel As Panel = _Dialog._PagePanel
                                                    Assert.InRange(_First.Left * 2, Panel.Width - _First.Width - 1, Panel.Width - _First.Width + 1)
                                                    Assert.InRange(_First.Top * 2, Panel.Height - _First.Height - 1, Panel.Height - _First.Height + 1)
+                                                   Form.Close()
+                                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ResizeAction_FitsThePageInsideThePanel()
+        _Dialog.ResizeAction = ConfigDialog.PageResizeAction.Resize
+        ShowWith(AddressOf _Dialog.ShowDialog, Sub(Form)
+                                                   Dim Panel As Panel = _Dialog._PagePanel
+                                                   Assert.Equal(New Size(Panel.Width - 4, Panel.Height - 4), _First.Size)
+                                                   Assert.Equal(Point.Empty, _First.Location)
                                                    Form.Close()
                                                End Sub)
     End Sub

@@ -35,6 +35,13 @@ Friend Module DialogHelper
         Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
+    ''' <summary>
+    ''' Calls a protected On... method of Target, as the user's click or key would.
+    ''' </summary>
+    Friend Sub Raise(ByVal Target As Control, ByVal Method As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(Method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Target, {e})
+    End Sub
+
     Friend Function FindButton(ByVal Parent As Control, ByVal Text As String) As Button
         Return Parent.Controls.OfType(Of Button)().Single(Function(b) b.Text = Text)
     End Function

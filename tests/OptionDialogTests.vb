@@ -112,4 +112,15 @@ Public Class OptionDialogTests
         Assert.Equal("#FF0000", ValueOf("Colour"))
     End Sub
 
+    <Fact>
+    Public Sub Slider_ReversedRangeFallsBackToZeroToOneAndClampsTheDefault()
+        Dim Reversed As OptionDialog.OptionSlider = Add(New OptionDialog.OptionSlider, OptionDialog.OptionType.Slider, "Reversed", "5")
+        Reversed.MinValue = 10
+        ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                             Dim Track As TrackBar = Find(Of TrackBar)(Form, "Reversed_Slider")
+                                             Assert.Equal({0, 1, 1}, {Track.Minimum, Track.Maximum, Track.Value})
+                                             FindButton(Form, "&Cancel").PerformClick()
+                                         End Sub)
+    End Sub
+
 End Class
