@@ -11,8 +11,7 @@ Namespace Controls
 
         Private _GradBrush As LinearGradientBrush
         Private _BorderPen As Pen
-        Private _StartColor As Color = Color.Black
-        Private _EndColor As Color = Color.White
+        Private _StartColor As Color
 
         Public Sub New()
             SetStyle(ControlStyles.DoubleBuffer, True)
@@ -24,7 +23,7 @@ Namespace Controls
             Height = 7
 
             _BorderPen = New Pen(Color.Black)
-            Reset(_StartColor, _EndColor)
+            Reset(Color.Black, Color.White)
         End Sub
 
         Public ReadOnly Property StartColor() As Color
@@ -35,12 +34,11 @@ Namespace Controls
 
         Public Sub Reset(ByVal StartColor As Color, ByVal EndColor As Color)
             _StartColor = StartColor
-            _EndColor = EndColor
 
             If _GradBrush IsNot Nothing Then _GradBrush.Dispose()
             ' The same 99 by 4 fill as ColorTrackBar; the brush is one pixel wider so the last
             ' column gets the end colour.
-            _GradBrush = New LinearGradientBrush(New Rectangle(1, 2, 100, 4), _StartColor, _EndColor, 0.0F, False)
+            _GradBrush = New LinearGradientBrush(New Rectangle(1, 2, 100, 4), StartColor, EndColor, 0.0F, False)
             Invalidate()
         End Sub
 
