@@ -543,14 +543,14 @@ Public Class ColorDialog
             e.SuppressKeyPress = True
         ElseIf e.Modifiers = Keys.ControlKey Or e.Modifiers = Keys.Control Then
             Dim CopyPaste As New Regex("^c?v?x?C?V?X?")
-            If Not CopyPaste.IsMatch(Chr(e.KeyValue)) Then
+            If Not CopyPaste.IsMatch(Chr(e.KeyCode)) Then
                 e.SuppressKeyPress = True
             End If
         Else
-            ' Chr(e.KeyValue) maps the top-row digit keys (codes 48–57) to "0"–"9". Any key
+            ' Chr(e.KeyCode) maps the top-row digit keys (codes 48–57) to "0"–"9". Any key
             ' whose code is not a digit character fails this one-character match.
             Dim Number As New Regex("^[0-9]?[0-9]?[0-9]?$")
-            If Not Number.IsMatch(Chr(e.KeyValue)) Then
+            If Not Number.IsMatch(Chr(e.KeyCode)) Then
                 e.SuppressKeyPress = True
             End If
         End If
@@ -581,19 +581,19 @@ Public Class ColorDialog
             'nothing
         ElseIf e.Modifiers = Keys.ControlKey Or e.Modifiers = Keys.Control Then
             Dim CopyPaste As New Regex("^c?v?x?C?V?X?")
-            If Not CopyPaste.IsMatch(Chr(e.KeyValue)) Then
+            If Not CopyPaste.IsMatch(Chr(e.KeyCode)) Then
                 e.SuppressKeyPress = True
             End If
         ElseIf e.Modifiers = Keys.ShiftKey Or e.Modifiers = Keys.Shift Then
             Dim ShiftLetter As New Regex("^[a-fA-F]+$")
-            If Not ShiftLetter.IsMatch(Chr(e.KeyValue)) Then
+            If Not ShiftLetter.IsMatch(Chr(e.KeyCode)) Then
                 e.SuppressKeyPress = True
             End If
         Else
             ' Letter key codes are the uppercase codes (65–90), so Chr gives "A"–"Z" whether
             ' or not Shift is down.
             Dim LetterNumber As New Regex("^[a-fA-F0-9]+$")
-            If Not LetterNumber.IsMatch(Chr(e.KeyValue)) Then
+            If Not LetterNumber.IsMatch(Chr(e.KeyCode)) Then
                 e.SuppressKeyPress = True
             End If
         End If

@@ -95,4 +95,22 @@ Public Class ColorDialogTests
         Assert.Equal(255, _Dialog.Color.R)
     End Sub
 
+    <Fact>
+    Public Sub KeyFilters_TakeShiftAndCtrlKeysByTheirKeyCode()
+        ShowWith(AddressOf _Dialog.ShowDialog, Sub(Form)
+                                                   Dim Hex As TextBox = AllControls(Form).OfType(Of TextBox)().Single(Function(t) t.MaxLength = 7)
+                                                   Dim Red As TextBox = ModePanel(Form, "R").Controls.OfType(Of TextBox)().First()
+                                                   Dim ShiftA As New KeyEventArgs(Keys.Shift Or Keys.A)
+                                                   Dim ShiftD3 As New KeyEventArgs(Keys.Shift Or Keys.D3)
+                                                   Dim CtrlV As New KeyEventArgs(Keys.Control Or Keys.V)
+                                                   Raise(Hex, "OnKeyDown", ShiftA)
+                                                   Raise(Hex, "OnKeyDown", ShiftD3)
+                                                   Raise(Red, "OnKeyDown", CtrlV)
+                                                   Assert.False(ShiftA.SuppressKeyPress)
+                                                   Assert.True(ShiftD3.SuppressKeyPress)
+                                                   Assert.False(CtrlV.SuppressKeyPress)
+                                                   Form.Close()
+                                               End Sub)
+    End Sub
+
 End Class
