@@ -34,14 +34,15 @@ Public Class ColorCommandLink
     End Sub
 
     Private Sub ColorCommandLink_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Click
-        Dim cDialog As ColorDialog = New ColorDialog
-        cDialog.Color = Color
+        Using cDialog As ColorDialog = New ColorDialog
+            cDialog.Color = Color
 
-        If cDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            ' Assigned through the property so the brush is rebuilt and ColorChanged fires;
-            ' Cancel leaves the color unchanged.
-            Color = cDialog.Color
-        End If
+            If cDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                ' Assigned through the property so the brush is rebuilt and ColorChanged fires;
+                ' Cancel leaves the color unchanged.
+                Color = cDialog.Color
+            End If
+        End Using
     End Sub
 
     Private Sub ColorCommandLink_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
@@ -81,6 +82,7 @@ Public Class ColorCommandLink
             If _Brush IsNot Nothing Then : _Brush.Dispose() : _Brush = Nothing : End If
             ' Runs on every set, so ColorChanged fires even when the value is the same.
             _Brush = New SolidBrush(_Color)
+            Invalidate()
 
             'call the color changed event
             RaiseEvent ColorChanged(Me)

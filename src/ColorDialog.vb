@@ -501,8 +501,8 @@ Public Class ColorDialog
 
     ''' <summary>
     ''' Runs before the caller parses the text. Non-numeric text becomes MinValue and numbers
-    ''' are clamped to [MinValue, MaxValue], e.g. "400" with max 360 becomes "360". Empty text
-    ''' is left alone so the user can keep typing.
+    ''' are clamped to [MinValue, MaxValue], e.g. "400" with max 360 becomes "360", and rounded
+    ''' to whole numbers. Empty text is left alone so the user can keep typing.
     ''' </summary>
     Private Sub NumberBox_KeyUp(ByVal sender As TextBox, ByVal MinValue As Integer, ByVal MaxValue As Integer)
         If sender.Text.Equals(String.Empty) Then
@@ -512,11 +512,15 @@ Public Class ColorDialog
         If Not IsNumeric(sender.Text) Then
             sender.Text = MinValue
         End If
-        If Convert.ToInt32(sender.Text) < MinValue Then
+        If CDbl(sender.Text) < MinValue Then
             sender.Text = MinValue
         End If
-        If Convert.ToInt32(sender.Text) > MaxValue Then
+        If CDbl(sender.Text) > MaxValue Then
             sender.Text = MaxValue
+        End If
+        ' A pasted decimal such as "1.5" is rounded to a whole number, which the callers parse.
+        If Not Integer.TryParse(sender.Text, Nothing) Then
+            sender.Text = CInt(sender.Text)
         End If
     End Sub
 
@@ -701,7 +705,7 @@ Public Class ColorDialog
 
     ''' <summary>
     ''' In HSL mode hue, saturation and value are all rebuilt from the slider positions, with
-    ''' Value standing for the L slider.
+    ''' Value standing for the L slider. The moved slider's box shows its new degrees or percent.
     ''' </summary>
     Private Sub SliderH_ValueChanged(ByVal Value As Single)
         Dim rgb As New ColorConverter.RGB(Me._SelectedColor.R, Me._SelectedColor.G, Me._SelectedColor.B)
@@ -712,6 +716,7 @@ Public Class ColorDialog
         hsv.Value = CInt(Me._SliderL.Value * 255.0!)
 
         Me.ChangeVisibleColor(ColorConverter.HSVtoColor(hsv))
+        Me._TextH.Text = Convert.ToInt32(Value * 360!)
 
         ' After the preview, the L track is redrawn to end at this hue and saturation at full
         ' value. The S track's end becomes full saturation at the current value, and its start
@@ -732,6 +737,7 @@ Public Class ColorDialog
         hsv.Value = CInt(Me._SliderL.Value * 255.0!)
 
         Me.ChangeVisibleColor(ColorConverter.HSVtoColor(hsv))
+        Me._TextS.Text = Convert.ToInt32(Value * 100!)
 
         hsv.Value = 255
         Me._TrackL.Reset(Color.Black, ColorConverter.HSVtoColor(hsv))
@@ -750,6 +756,7 @@ Public Class ColorDialog
         hsv.Value = CInt(Value * 255!)
 
         Me.ChangeVisibleColor(ColorConverter.HSVtoColor(hsv))
+        Me._TextL.Text = Convert.ToInt32(Value * 100!)
 
         hsv.Saturation = 255
         rgb = New ColorConverter.RGB(Me._TrackS.StartColor.R, Me._TrackS.StartColor.G, Me._TrackS.StartColor.B)

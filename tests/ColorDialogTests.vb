@@ -60,6 +60,7 @@ Public Class ColorDialogTests
         ShowWith(AddressOf _Dialog.ShowDialog, Sub(Form)
                                                    SwitchToHsl(Form)
                                                    ModePanel(Form, "H").Controls.OfType(Of Slider)().Single(Function(s) s.Top = 8).Value = 0.6F
+                                                   Assert.Equal("216", Texts(ModePanel(Form, "H"))(0))
                                                    FindButton(Form, "&Ok").PerformClick()
                                                End Sub)
 
@@ -86,6 +87,9 @@ Public Class ColorDialogTests
     Public Sub NumberBox_ClampsToItsRange()
         ShowWith(AddressOf _Dialog.ShowDialog, Sub(Form)
                                                    Dim Red As TextBox = ModePanel(Form, "R").Controls.OfType(Of TextBox)().First()
+                                                   Red.Text = "1.5"
+                                                   Raise(Red, "OnKeyUp", New KeyEventArgs(Keys.V))
+                                                   Assert.Equal("2", Red.Text)
                                                    Red.Text = "300"
                                                    Raise(Red, "OnKeyUp", New KeyEventArgs(Keys.D0))
                                                    Assert.Equal("255", Red.Text)

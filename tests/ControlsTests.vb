@@ -47,6 +47,19 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub NewColorBar_PaintsEveryRowAtAnySize()
+        Dim Bar As New NewColorBar
+        Bar.Size = New Size(300, 24)
+        Bar.Size = New Size(20, 60)
+        Dim Base As Color = Color.Empty
+        AddHandler Bar.ColorSelected, Sub(Actual As Color, BaseColor As Color, Bright As Color) Base = BaseColor
+
+        Raise(Bar, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 10, 50, 0))
+
+        Assert.Equal(255, CInt(Base.A))
+    End Sub
+
+    <Fact>
     Public Sub FontCommandLink_SelectedFontRaisesFontChanged()
         Dim Link As New FontCommandLink
         Dim Raised As Object = Nothing

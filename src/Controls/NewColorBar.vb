@@ -101,6 +101,9 @@ Namespace Controls
                 _Base.Dispose()
                 _Base = Nothing
 
+                _BarImage.Dispose()
+                _BarImage = Nothing
+
                 _Alpha.Dispose()
                 _Alpha = Nothing
 
@@ -125,10 +128,10 @@ Namespace Controls
         Private _BarImage As Bitmap
 
         ''' <summary>
-        ''' Paints one 1-pixel row per step, and row y uses y for the weaker channels. Row 0 holds
-        ''' pure hues, and row 100 starts at (255, 100, 100). The row index becomes a color channel,
-        ''' so it must stay within 0 to 255, which limits Width to 256; Color.FromArgb rejects
-        ''' larger values. A zero Width or Height makes the Bitmap constructor fail.
+        ''' Paints one 1-pixel row per step down the Height, and row y uses y for the weaker
+        ''' channels. Row 0 holds pure hues, and row 100 starts at (255, 100, 100). The row index
+        ''' becomes a color channel, so rows past 255 use 255, the most Color.FromArgb takes. A zero
+        ''' Width or Height makes the Bitmap constructor fail.
         ''' </summary>
         Private Function DrawMultiGradientBitmap() As Bitmap
 
@@ -141,10 +144,11 @@ Namespace Controls
                 Dim rect As Rectangle
                 Dim x As Integer
 
-                While x < Me.Width
+                While x < Me.Height
                     rect = New Rectangle(0, x, Me.Width, 1)
+                    Dim channel As Integer = Math.Min(x, 255)
                     Using lgb As LinearGradientBrush = New LinearGradientBrush(rect, Color.Blue, Color.Red, 0.0F, False)
-                        Dim Colors() As Color = New Color() {Color.FromArgb(brightness, x, x), Color.FromArgb(brightness, brightness, x), Color.FromArgb(x, brightness, x), Color.FromArgb(x, brightness, brightness), Color.FromArgb(x, x, brightness), Color.FromArgb(brightness, x, brightness), Color.FromArgb(brightness, x, x)}
+                        Dim Colors() As Color = New Color() {Color.FromArgb(brightness, channel, channel), Color.FromArgb(brightness, brightness, channel), Color.FromArgb(channel, brightness, channel), Color.FromArgb(channel, brightness, brightness), Color.FromArgb(channel, channel, brightness), Color.FromArgb(brightness, channel, brightness), Color.FromArgb(brightness, channel, channel)}
                         ' Same stops as ColorTrackBar, so the hues line up with that strip.
                         Dim Positions() As Single = New Single() {0.0F, 0.1667F, 0.3372F, 0.502F, 0.6686F, 0.8313F, 1.0F}
                         Dim cBlend As ColorBlend = New ColorBlend
@@ -176,8 +180,9 @@ Namespace Controls
 
             'make sure the mouse is within the bounds of the picturebox
             If e.X > 2 And e.X < Me.Width - 4 And e.Y > 2 And e.Y < Me.Height - 4 Then
-                'shift the cMouseLoc variable down 2 because 2 pixles
-                cMouseLoc = New Point(cMouseLoc.X - 2, cMouseLoc.Y - 2)
+                ' Shift down 2 for the border, then scale up as OnPaint scales the image down into
+                ' the inner area, so the pixel read is the one drawn under the pointer.
+                cMouseLoc = New Point((cMouseLoc.X - 2) * Me.Width \ (Me.Width - 4), (cMouseLoc.Y - 2) * Me.Height \ (Me.Height - 4))
 
                 'set the dropper cursor
                 SetDropperCursor()
@@ -186,13 +191,13 @@ Namespace Controls
                 If e.Button = Windows.Forms.MouseButtons.Left Then
                     'get the colors from the location the person has clicked 
                     Dim BarColor As Color = _BarImage.GetPixel(cMouseLoc.X, cMouseLoc.Y)
-                    ' The bounds test plus the 2-pixel shift keep coordinates inside the bitmaps:
-                    ' with Width 200, e.X runs from 3 to 195 and the pixel from 1 to 193.
+                    ' The bounds test plus the shift and scale keep coordinates inside the bitmaps:
+                    ' with Width 200, e.X runs from 3 to 195 and the pixel from 1 to 196.
                     Dim BaseColor As Color = _Base.GetPixel(cMouseLoc.X, cMouseLoc.Y)
                     Dim BrightColor As Color = _Alpha.GetPixel(cMouseLoc.X, cMouseLoc.Y)
 
                     'make sure the colors chosen are not transparent
-                    If BarColor.Equals(Color.Transparent) = False And BaseColor.Equals(Color.Transparent) = False Then
+                    If BarColor.A <> Color.Transparent.A And BaseColor.A <> Color.Transparent.A Then
                         'call the selected color event
                         RaiseEvent ColorSelected(BarColor, BaseColor, BrightColor)
                     End If
@@ -215,8 +220,9 @@ Namespace Controls
 
             'make sure the mouse is within the bounds of the picturebox
             If cMouseLoc.X > 2 And cMouseLoc.X < Me.Width - 4 And cMouseLoc.Y > 2 And cMouseLoc.Y < Me.Height - 4 Then
-                'shift the cMouseLoc variable down 2 because 2 pixles
-                cMouseLoc = New Point(cMouseLoc.X - 2, cMouseLoc.Y - 2)
+                ' Shift down 2 for the border, then scale up as OnPaint scales the image down into
+                ' the inner area, so the pixel read is the one drawn under the pointer.
+                cMouseLoc = New Point((cMouseLoc.X - 2) * Me.Width \ (Me.Width - 4), (cMouseLoc.Y - 2) * Me.Height \ (Me.Height - 4))
 
                 'set the dropper cursor
                 SetDropperCursor()
@@ -227,7 +233,7 @@ Namespace Controls
                 Dim BrightColor As Color = _Alpha.GetPixel(cMouseLoc.X, cMouseLoc.Y)
 
                 'make sure the colors chosen are not transparent
-                If BarColor.Equals(Color.Transparent) = False And BaseColor.Equals(Color.Transparent) = False Then
+                If BarColor.A <> Color.Transparent.A And BaseColor.A <> Color.Transparent.A Then
                     'call the selected color event
                     RaiseEvent ColorSelected(BarColor, BaseColor, BrightColor)
                 End If
