@@ -60,14 +60,15 @@ Public Class OptionDialog
     ''' </summary>
     Public Sub Reset()
 
-        ' Keys are "Label_TypeName" and are split at the first underscore. For "Name_Text" the
-        ' label is "Name" and the type is Text. Separators never have a control here.
+        ' Keys are "Label_TypeName" and are split at the last underscore, as a label may hold one.
+        ' For "Name_Text" the label is "Name" and the type is Text. Separators never have a
+        ' control here.
         For Each Ctrl As KeyValuePair(Of String, Control) In _Controls
 
             Dim Opt As OptionDialog.Option
             Dim FoundOption As Integer
             Dim Type As String = Ctrl.Key
-            Dim TypeIndex As Integer = Type.IndexOf("_")
+            Dim TypeIndex As Integer = Type.LastIndexOf("_")
             Type = Type.Substring(TypeIndex + 1, Type.Length - TypeIndex - 1)
             Dim OptType As OptionType = CType([Enum].Parse(GetType(OptionType), Type), OptionType)
 
@@ -99,7 +100,8 @@ Public Class OptionDialog
                     CB.SelectedIndex = Index
 
                 Case OptionType.Checkbox
-                    CType(Ctrl.Value, CheckBox).Checked = CType(Opt.DefaultValue, Boolean)
+                    ' As in CreateCheckboxOption, an unparseable default leaves the box unchecked.
+                    Boolean.TryParse(Opt.DefaultValue, CType(Ctrl.Value, CheckBox).Checked)
 
                 Case OptionType.RadioGroup
 
@@ -130,7 +132,7 @@ Public Class OptionDialog
         For Each Ctrl As KeyValuePair(Of String, Control) In _Controls
 
             Type = Ctrl.Key
-            TypeIndex = Type.IndexOf("_")
+            TypeIndex = Type.LastIndexOf("_")
             Type = Type.Substring(TypeIndex + 1, Type.Length - TypeIndex - 1)
             Dim OptType As OptionType = CType([Enum].Parse(GetType(OptionType), Type), OptionType)
 
@@ -147,6 +149,11 @@ Public Class OptionDialog
                     Dim Sel As OptionSelect = _Options(FoundOption)
                     Dim Keypair As KeyValuePair(Of String, String)
 
+                    ' A default that matches no item leaves nothing selected, and so no value.
+                    If (CB.SelectedIndex = -1) Then
+                        Opt.Value = Nothing
+                        Exit Select
+                    End If
                     Keypair = CType(CB.Items(CB.SelectedIndex), KeyValuePair(Of String, String))
 
                     Opt.Value = Sel.Options(Keypair.Key)
@@ -323,9 +330,10 @@ Public Class OptionDialog
 
     Public Function Show() As DialogResult
         ' Save runs only after Ok. On Cancel, Revert has already put every Value back, and the
-        ' controls still hold their edits.
+        ' edits go with the disposed form.
         ShowForm()
         If _Result = Windows.Forms.DialogResult.OK Then Save()
+        _Form.Dispose()
         Return _Result
     End Function
 
@@ -335,10 +343,16 @@ Public Class OptionDialog
         Dialog.ShowApply = ApplyButton
         Dialog.ShowForm()
         If _Result = Windows.Forms.DialogResult.OK Then Dialog.Save()
+        Dialog._Form.Dispose()
         Return _Result
     End Function
 
     Private Sub ShowForm()
+        ' Show disposes the form once it has saved, so a later Show builds the form and every
+        ' option control again.
+        If _Form.IsDisposed Then _Form = New NoCloseForm
+        _Controls.Clear()
+        _OptionGroupBottom = 0
         ' InitForm must come first: option layout reads _Form.ClientSize and adds to
         ' _ContentPanel. ShowDialog blocks until the form closes.
         InitForm()
@@ -579,10 +593,10 @@ Public Class OptionDialog
         ' Every radio row adds its own height plus 12, after the label plus 12.
         Dim Height As Integer = Label.Height + _Padding
 
-        For i As Integer = 0 To Opt.Options.Count - 1
+        For Each Item As String In Opt.Options.Values
 
             Dim rb As RadioButton = New RadioButton
-            rb.Text = Opt.Options(i)
+            rb.Text = Item
             rb.BackColor = Color.Transparent
             rb.Font = _Font
             rb.Top = Height
@@ -642,14 +656,15 @@ Public Class OptionDialog
 
         CreateOptionLabel(Opt.Label)
 
-        ' A reversed range falls back to 0..1. The default is then clamped into the range, so the
-        ' Value assignment below stays in range.
+        ' A reversed range falls back to 0..1. The default is then clamped into the range, and an
+        ' empty or non-numeric one starts at the minimum, so the Value assignment below stays in
+        ' range.
         If (Opt.MaxValue < Opt.MinValue) Then
             Opt.MaxValue = 1
             Opt.MinValue = 0
         End If
 
-        If (Opt.DefaultValue < Opt.MinValue) Then Opt.DefaultValue = Opt.MinValue
+        If (Not IsNumeric(Opt.DefaultValue) OrElse Opt.DefaultValue < Opt.MinValue) Then Opt.DefaultValue = Opt.MinValue
         If (Opt.DefaultValue > Opt.MaxValue) Then Opt.DefaultValue = Opt.MaxValue
 
         Dim tb As TrackBar = New TrackBar
@@ -853,9 +868,10 @@ Public Class OptionDialog
 
         Dialog.CheckFileExists = True
         Dialog.CheckPathExists = True
-        ' FullName turns a relative path in the box into an absolute one, based on the current
-        ' directory.
-        Dialog.InitialDirectory = New DirectoryInfo(Box.Text).FullName
+        ' The dialog opens in the folder of the file in the box; DirectoryName turns a relative
+        ' path into an absolute one, based on the current directory. An empty box leaves the
+        ' dialog's own start folder.
+        If (Box.Text <> String.Empty) Then Dialog.InitialDirectory = New FileInfo(Box.Text).DirectoryName
         Dialog.Multiselect = False
         Dialog.Title = "Select File..."
         Dialog.Filter = "All Files (*.*)|*.*"
@@ -874,7 +890,7 @@ Public Class OptionDialog
         Dim Dialog As FolderBrowserDialog = New FolderBrowserDialog
 
         Dialog.ShowNewFolderButton = True
-        Dialog.SelectedPath = New DirectoryInfo(Box.Text).FullName
+        If (Box.Text <> String.Empty) Then Dialog.SelectedPath = New DirectoryInfo(Box.Text).FullName
         Dialog.Description = "Select Directory..."
 
         If (Dialog.ShowDialog = Windows.Forms.DialogResult.OK) Then
@@ -896,7 +912,7 @@ Public Class OptionDialog
 
         Dim Ctrl As Control = CType(sender, Control)
         ' The tip pops up just under the control's bottom edge.
-        Dim Location As Point = _Form.PointToScreen(Ctrl.Location)
+        Dim Location As Point = Ctrl.Parent.PointToScreen(Ctrl.Location)
         Location = New Point(Location.X, Location.Y + Ctrl.Height)
         Help.ShowPopup(CType(sender, Control), Ctrl.Tag, Location)
     End Sub

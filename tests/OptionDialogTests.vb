@@ -49,6 +49,11 @@ Public Class OptionDialogTests
 
     <Fact>
     Public Sub Ok_HandsBackWhatWasEdited()
+        Add(New OptionDialog.OptionText, OptionDialog.OptionType.Text, "Log_Level", "info")
+        Dim Shape As OptionDialog.OptionRadioGroup = Add(New OptionDialog.OptionRadioGroup, OptionDialog.OptionType.RadioGroup, "Shape", "Round")
+        Shape.Options.Add("round", "Round") : Shape.Options.Add("square", "Square")
+        Dim Unmatched As OptionDialog.OptionSelect = Add(New OptionDialog.OptionSelect, OptionDialog.OptionType.Select, "Unmatched", "none")
+        Unmatched.Options.Add("One", "1")
         Dim Result As DialogResult = ShowWith(AddressOf _Dialog.Show, Sub(Form)
                                                                           Edit(Form)
                                                                           FindButton(Form, "&Ok").PerformClick()
@@ -56,6 +61,7 @@ Public Class OptionDialogTests
 
         Assert.Equal(DialogResult.OK, Result)
         Assert.Equal({"Edited", "False", "Large", "light", "80"}, {ValueOf("Name"), ValueOf("Enabled"), ValueOf("Size"), ValueOf("Theme"), ValueOf("Volume")})
+        Assert.Equal({"info", "Round", Nothing}, {ValueOf("Log_Level"), ValueOf("Shape"), ValueOf("Unmatched")})
     End Sub
 
     <Fact>
@@ -83,6 +89,8 @@ Public Class OptionDialogTests
 
     <Fact>
     Public Sub Reset_PutsTheControlsBackAndEnablesApply()
+        Add(New OptionDialog.Option, OptionDialog.OptionType.Checkbox, "Blank", String.Empty)
+        Add(New OptionDialog.OptionSlider, OptionDialog.OptionType.Slider, "Unset", String.Empty)
         ShowWith(AddressOf _Dialog.Show, Sub(Form)
                                              Edit(Form)
                                              FindButton(Form, "&Apply").PerformClick()
@@ -91,9 +99,45 @@ Public Class OptionDialogTests
                                              Assert.True(Find(Of CheckBox)(Form, "Enabled_Checkbox").Checked)
                                              Assert.Equal(1, Find(Of ComboBox)(Form, "Theme_Select").SelectedIndex)
                                              Assert.Equal(50, Find(Of TrackBar)(Form, "Volume_Slider").Value)
+                                             Assert.False(Find(Of CheckBox)(Form, "Blank_Checkbox").Checked)
+                                             Assert.Equal(0, Find(Of TrackBar)(Form, "Unset_Slider").Value)
                                              Assert.True(FindButton(Form, "&Apply").Enabled)
                                              FindButton(Form, "&Cancel").PerformClick()
                                          End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Show_ASecondTimeBuildsTheOptionsAgain()
+        ShowWith(AddressOf _Dialog.Show, Sub(Form) FindButton(Form, "&Cancel").PerformClick())
+        ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                             Dim Content As Panel = Form.Controls.OfType(Of Panel)().Single(Function(p) p.AutoScroll)
+                                             Assert.Single(Content.Controls.Find("Name_Text", False))
+                                             FindButton(Form, "&Cancel").PerformClick()
+                                         End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks each browse button with its box emptied; a timer closes the file or folder dialog.
+    ''' </summary>
+    <Fact>
+    Public Sub BrowseButtons_OpenTheirDialogWithAnEmptyBox()
+        Add(New OptionDialog.Option, OptionDialog.OptionType.File, "Log file", String.Empty)
+        Add(New OptionDialog.Option, OptionDialog.OptionType.Directory, "Folder", String.Empty)
+        Dim Opened As New List(Of String)
+        ShowWith(AddressOf _Dialog.Show, Sub(Form)
+                                             For Each Browse As Button In AllControls(Form).OfType(Of Button)().Where(Function(b) b.Text = "...").ToList()
+                                                 ShowWith(Of Object)(Function()
+                                                                         Browse.PerformClick()
+                                                                         Return Nothing
+                                                                     End Function, Sub(Picker)
+                                                                                       Opened.Add(Picker.Text)
+                                                                                       Picker.Close()
+                                                                                   End Sub)
+                                             Next
+                                             FindButton(Form, "&Cancel").PerformClick()
+                                         End Sub)
+
+        Assert.Equal(2, Opened.Count)
     End Sub
 
     <Fact>
