@@ -332,11 +332,11 @@ Public Class ConfigDialog : Inherits Form
     If Blue < 0 Then Blue = 0
 
     Dim Color1 As Color = Color.FromArgb(Alpha, Red, Green, Blue)
-    ' The gradient spans twice the panel width but only the left half is filled, so the right
-    ' edge stops midway to GradientActiveCaption. For a 200-wide panel the gradient runs over
-    ' 400 pixels.
+    ' The gradient starts from the darker caption shade and spans twice the panel width, but only
+    ' the left half is filled, so the right edge stops midway to GradientActiveCaption. For a
+    ' 200-wide panel the gradient runs over 400 pixels.
     Dim Rect1 As RectangleF = New RectangleF(0.0F, 0.0F, _NavPanel.Width * 2, _NavPanel.Height)
-    Dim LinearBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(Rect1, SystemColors.ActiveCaption, SystemColors.GradientActiveCaption, Drawing2D.LinearGradientMode.Horizontal)
+    Dim LinearBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(Rect1, Color1, SystemColors.GradientActiveCaption, Drawing2D.LinearGradientMode.Horizontal)
     Dim FillRect As RectangleF = New RectangleF(0.0F, 0.0F, _NavPanel.Width, _NavPanel.Height)
 
     e.Graphics.FillRectangle(LinearBrush, FillRect)
