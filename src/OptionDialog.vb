@@ -191,8 +191,8 @@ Public Class OptionDialog
     End Sub
 
     ''' <summary>
-    ''' Only Value changes here; controls keep what is on screen. Radio groups, separators and
-    ''' command buttons are left as they are.
+    ''' Only Value changes here; controls keep what is on screen. Separators and command buttons
+    ''' are left as they are.
     ''' </summary>
     Private Sub Revert()
         For i As Integer = 0 To _Options.Count - 1
@@ -201,7 +201,7 @@ Public Class OptionDialog
 
             Select Case Opt.Type
 
-                Case OptionType.Text, OptionType.Checkbox, OptionType.Select, OptionType.Slider, OptionType.File, OptionType.Directory, OptionType.Color
+                Case OptionType.Text, OptionType.Checkbox, OptionType.RadioGroup, OptionType.Select, OptionType.Slider, OptionType.File, OptionType.Directory, OptionType.Color
                     Opt.Value = Opt.DefaultValue
                 ' Same shadowing as in Save: the Font-typed members are only reached through an
                 ' OptionFont reference.

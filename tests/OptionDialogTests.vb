@@ -72,7 +72,7 @@ Public Class OptionDialogTests
                                                                       End Sub)
 
         Assert.Equal(DialogResult.Cancel, Result)
-        Assert.Equal({"Selrino", "True", "dark", "50"}, {ValueOf("Name"), ValueOf("Enabled"), ValueOf("Theme"), ValueOf("Volume")})
+        Assert.Equal({"Selrino", "True", "Medium", "dark", "50"}, {ValueOf("Name"), ValueOf("Enabled"), ValueOf("Size"), ValueOf("Theme"), ValueOf("Volume")})
     End Sub
 
     <Fact>
