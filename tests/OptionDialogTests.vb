@@ -117,27 +117,28 @@ Public Class OptionDialogTests
     End Sub
 
     ''' <summary>
-    ''' Clicks each browse button with its box emptied; a timer closes the file or folder dialog.
+    ''' Clicks the browse button of a file and a directory option whose boxes are empty; a timer
+    ''' closes each file or folder dialog that opens.
     ''' </summary>
     <Fact>
     Public Sub BrowseButtons_OpenTheirDialogWithAnEmptyBox()
         Add(New OptionDialog.Option, OptionDialog.OptionType.File, "Log file", String.Empty)
         Add(New OptionDialog.Option, OptionDialog.OptionType.Directory, "Folder", String.Empty)
-        Dim Opened As New List(Of String)
+        Dim Opened As Integer
         ShowWith(AddressOf _Dialog.Show, Sub(Form)
                                              For Each Browse As Button In AllControls(Form).OfType(Of Button)().Where(Function(b) b.Text = "...").ToList()
                                                  ShowWith(Of Object)(Function()
                                                                          Browse.PerformClick()
                                                                          Return Nothing
                                                                      End Function, Sub(Picker)
-                                                                                       Opened.Add(Picker.Text)
+                                                                                       Opened += 1
                                                                                        Picker.Close()
                                                                                    End Sub)
                                              Next
                                              FindButton(Form, "&Cancel").PerformClick()
                                          End Sub)
 
-        Assert.Equal(2, Opened.Count)
+        Assert.Equal(2, Opened)
     End Sub
 
     <Fact>
