@@ -142,11 +142,11 @@ Namespace Controls
 
                 'setup the rest of our variables
                 Dim rect As Rectangle
-                Dim x As Integer
+                Dim y As Integer
 
-                While x < Me.Height
-                    rect = New Rectangle(0, x, Me.Width, 1)
-                    Dim channel As Integer = Math.Min(x, 255)
+                While y < Me.Height
+                    rect = New Rectangle(0, y, Me.Width, 1)
+                    Dim channel As Integer = Math.Min(y, 255)
                     Using lgb As LinearGradientBrush = New LinearGradientBrush(rect, Color.Blue, Color.Red, 0.0F, False)
                         Dim Colors() As Color = New Color() {Color.FromArgb(brightness, channel, channel), Color.FromArgb(brightness, brightness, channel), Color.FromArgb(channel, brightness, channel), Color.FromArgb(channel, brightness, brightness), Color.FromArgb(channel, channel, brightness), Color.FromArgb(brightness, channel, brightness), Color.FromArgb(brightness, channel, channel)}
                         ' Same stops as ColorTrackBar, so the hues line up with that strip.
@@ -157,9 +157,7 @@ Namespace Controls
                         lgb.InterpolationColors = cBlend
                         g.FillRectangle(lgb, rect)
                     End Using
-                    ' Only the increment matters; the Math.Min result is discarded, so this acts
-                    ' as x += 1.
-                    Math.Min(System.Threading.Interlocked.Increment(x), x - 1)
+                    y += 1
                 End While
 
             End Using
@@ -174,7 +172,7 @@ Namespace Controls
         ''' Inside the inner area this sets the dropper cursor. While the left button is held it
         ''' keeps raising ColorSelected, so dragging picks continuously.
         ''' </summary>
-        Private Sub SliderArrow_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+        Private Sub ColorBar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
             'update our current mouse location
             Dim cMouseLoc As Point = New Point(e.X, e.Y)
 
