@@ -249,9 +249,8 @@ Public Class ColorDialog
 
         Me._ColorPanel = New ColorPanel
         Me._ColorPanel.Size = New Size(_ColorPanelSize, _ColorPanelSize)
-        ' 54 is _ColorPanelSize, so the preview's right edge lines up with the black swatch's
-        ' right edge.
-        Me._ColorPanel.Location = New Point(Me._BlackColorPanel.Right + -54, _Padding)
+        ' The preview's right edge lines up with the black swatch's right edge.
+        Me._ColorPanel.Location = New Point(Me._BlackColorPanel.Right - _ColorPanelSize, _Padding)
         Me._Content.Controls.Add(Me._ColorPanel)
 
         Me._Content.Controls.Add(Me._HtmlValue)
@@ -784,7 +783,7 @@ Public Class ColorDialog
     ''' Pushes the stored color into the controls of the mode in use before the dialog first
     ''' shows.
     ''' </summary>
-    Private Sub NewColorDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ColorDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.ChangeColor(Me._SelectedColor)
     End Sub
 
