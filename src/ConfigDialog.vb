@@ -161,8 +161,8 @@ Public Class ConfigDialog : Inherits Form
   End Sub
 
   Private Sub SetButtonPosition()
-    _Cancel.Top = CInt(Me.ClientSize.Height - _Padding - _Cancel.Height)
-    _Cancel.Left = CInt(Me.ClientSize.Width - _Padding - _Cancel.Width)
+    _Cancel.Top = Me.ClientSize.Height - _Padding - _Cancel.Height
+    _Cancel.Left = Me.ClientSize.Width - _Padding - _Cancel.Width
 
     If _DialogShowApply Then
       _Apply.Top = _Cancel.Top
@@ -250,10 +250,11 @@ Public Class ConfigDialog : Inherits Form
 
     If Page.NavigationIcon Is Nothing Then Exit Sub
 
-    Dim Top As Integer = 6
+    Dim Top As Integer = _NavLabelTopPadding
     Dim Left As Integer = 8
 
-    ' The 16 by 16 icon sits at (8, 6), inside the 32-pixel left padding.
+    ' The 16 by 16 icon sits at (8, 6), level with the text's top padding and inside the
+    ' 32-pixel left padding.
     e.Graphics.DrawImage(Page.NavigationIcon, Left, Top, 16, 16)
   End Sub
 
