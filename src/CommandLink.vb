@@ -29,7 +29,7 @@ Public Class CommandLink
         MyBase.OnClick(e)
     End Sub
 
-    Private Sub ColorCommandLink_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub CommandLink_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         _Label.Width = Width - 10 - 48
         _Label.Height = Height - 8
     End Sub
@@ -67,7 +67,7 @@ Public Class CommandLinkBase
     End Sub
 
     Protected Sub Me_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        Dim bluePen As Pen = Nothing
+        Dim outlinePen As Pen = Nothing
 
         Dim myRect As Rectangle = ClientRectangle
         ' Shrinks to (1, 1, W - 2, H - 2), so X + Width lands on the last visible column; at
@@ -76,7 +76,7 @@ Public Class CommandLinkBase
 
         If _MouseOver Then
             ' Create a pen to draw with:
-            bluePen = SystemPens.ButtonShadow.Clone()
+            outlinePen = SystemPens.ButtonShadow.Clone()
 
             ' Create the background brush:
             Dim background As Drawing2D.LinearGradientBrush
@@ -102,26 +102,26 @@ Public Class CommandLinkBase
             background = Nothing
         ElseIf _Activated Or _Default Then
             ' Create a pen to draw with:
-            bluePen = SystemPens.InactiveCaption.Clone()
+            outlinePen = SystemPens.InactiveCaption.Clone()
         End If
 
         ' Draw the outline using lines, to force a sharp corner at top left:
-        If bluePen IsNot Nothing Then
-            bluePen.LineJoin = Drawing2D.LineJoin.Round
+        If outlinePen IsNot Nothing Then
+            outlinePen.LineJoin = Drawing2D.LineJoin.Round
             ' The eight segments cut all four corners with 2-pixel diagonals.
-            e.Graphics.DrawLine(bluePen, myRect.X + 2, myRect.Y, myRect.X + myRect.Width - 2, myRect.Y)
-            e.Graphics.DrawLine(bluePen, myRect.X + myRect.Width - 2, myRect.Y, myRect.X + myRect.Width, myRect.Y + 2)
-            e.Graphics.DrawLine(bluePen, myRect.X + myRect.Width, myRect.Y + 2, myRect.X + myRect.Width, myRect.Y + myRect.Height - 2)
-            e.Graphics.DrawLine(bluePen, myRect.X + myRect.Width, myRect.Y + myRect.Height - 2, myRect.X + myRect.Width - 2, myRect.Y + myRect.Height)
-            e.Graphics.DrawLine(bluePen, myRect.X + myRect.Width - 2, myRect.Y + myRect.Height, myRect.X + 2, myRect.Y + myRect.Height)
-            e.Graphics.DrawLine(bluePen, myRect.X + 2, myRect.Y + myRect.Height, myRect.X, myRect.Y + myRect.Height - 2)
-            e.Graphics.DrawLine(bluePen, myRect.X, myRect.Y + myRect.Height - 2, myRect.X, myRect.Y + 2)
-            e.Graphics.DrawLine(bluePen, myRect.X, myRect.Y + 2, myRect.X + 2, myRect.Y)
+            e.Graphics.DrawLine(outlinePen, myRect.X + 2, myRect.Y, myRect.X + myRect.Width - 2, myRect.Y)
+            e.Graphics.DrawLine(outlinePen, myRect.X + myRect.Width - 2, myRect.Y, myRect.X + myRect.Width, myRect.Y + 2)
+            e.Graphics.DrawLine(outlinePen, myRect.X + myRect.Width, myRect.Y + 2, myRect.X + myRect.Width, myRect.Y + myRect.Height - 2)
+            e.Graphics.DrawLine(outlinePen, myRect.X + myRect.Width, myRect.Y + myRect.Height - 2, myRect.X + myRect.Width - 2, myRect.Y + myRect.Height)
+            e.Graphics.DrawLine(outlinePen, myRect.X + myRect.Width - 2, myRect.Y + myRect.Height, myRect.X + 2, myRect.Y + myRect.Height)
+            e.Graphics.DrawLine(outlinePen, myRect.X + 2, myRect.Y + myRect.Height, myRect.X, myRect.Y + myRect.Height - 2)
+            e.Graphics.DrawLine(outlinePen, myRect.X, myRect.Y + myRect.Height - 2, myRect.X, myRect.Y + 2)
+            e.Graphics.DrawLine(outlinePen, myRect.X, myRect.Y + 2, myRect.X + 2, myRect.Y)
         End If
 
         ' Dispose of unmanaged resources
-        If bluePen IsNot Nothing Then bluePen.Dispose()
-        bluePen = Nothing
+        If outlinePen IsNot Nothing Then outlinePen.Dispose()
+        outlinePen = Nothing
     End Sub
 
     Protected Sub CommandLink_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
