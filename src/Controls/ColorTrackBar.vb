@@ -50,7 +50,6 @@ Namespace Controls
             e.Graphics.FillRectangle(_GradBrush, r)
 
             'draw a black backdrop for the gradient
-            r = New Rectangle()
             ' DrawRectangle covers width + 1 pixels, so this outline spans x 1 to 101 and y 1 to
             ' 6, around the fill at x 2 to 100 and y 2 to 5.
             r = New Rectangle(1, 1, 100, 5)
