@@ -82,7 +82,6 @@ Public Class OptionDialog
 
                 Case OptionType.Select
                     Dim CB As ComboBox = CType(Ctrl.Value, ComboBox)
-                    Dim Sel As OptionSelect = _Options(FoundOption)
                     Dim Keypair As KeyValuePair(Of String, String)
                     Dim Index As Integer = -1
                     Dim i As Integer = 0
